@@ -1,7 +1,7 @@
 Imports System.Collections.Specialized
 Imports System.Web
 
-Partial Class Agentsadd
+Partial Public Class Agentsadd
     Inherits AspNetMaker9_Travel_System_Centralized
 
     ''' <summary>

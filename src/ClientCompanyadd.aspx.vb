@@ -1,7 +1,7 @@
 Imports System.Collections.Specialized
 Imports System.Web
 
-Partial Class ClientCompanyadd
+Partial Public Class ClientCompanyadd
     Inherits AspNetMaker9_Travel_System_Centralized
 
     Public ClientCompany_add As cClientCompany_add

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="UserLevelPermissionslist.aspx.vb" Inherits="UserLevelPermissionslist" MasterPageFile="masterpage.master" CodePage="65001" %>
+<%@ Page Language="vb" AutoEventWireup="true" CodeBehind="UserLevelPermissionslist.aspx.vb" Inherits="UserLevelPermissionslist" MasterPageFile="masterpage.master" CodePage="65001" %>
 <asp:Content ID="Content" ContentPlaceHolderID="Content" Runat="Server">
 <% If ew_Empty(UserLevelPermissions.Export) Then %>
 <script type="text/javascript">

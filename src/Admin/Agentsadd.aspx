@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="Agentsadd.aspx.vb" CodePage="65001" Inherits="Agentsadd" MasterPageFile="masterpage.master" %>
+<%@ Page Language="vb" AutoEventWireup="true" CodeBehind="Agentsadd.aspx.vb" CodePage="65001" Inherits="Agentsadd" MasterPageFile="masterpage.master" %>
 <asp:Content ID="Content" ContentPlaceHolderID="Content" Runat="Server">
 <script type="text/javascript">
 <!--
