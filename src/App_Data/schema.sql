@@ -148,6 +148,33 @@ CREATE TABLE [dbo].[HomeSection] (
     [Special_EN] bit NOT NULL DEFAULT 0
 );
 
+CREATE TABLE [dbo].[Language] (
+    [LanguageID] int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Name] nvarchar(50) NOT NULL
+);
+
+CREATE TABLE [dbo].[CompanyBranch] (
+    [BranchID] int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [CompanyID] int NOT NULL,
+    [BranchName] nvarchar(255) NOT NULL,
+    [Phone] nvarchar(50) NULL,
+    [Address] nvarchar(255) NULL
+);
+
+CREATE TABLE [dbo].[CompanyBranchContactDictionary] (
+    [DictionaryID] int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [BranchID] int NULL,
+    [LanguageID] int NULL,
+    [Title] nvarchar(255) NOT NULL,
+    [Details] nvarchar(max) NULL,
+    [Sort] int NULL,
+    [Show] bit NOT NULL DEFAULT 0,
+    [UserID_Add] int NULL,
+    [Date_Add] datetime NULL,
+    [UserID_Edit] int NULL,
+    [Date_Edit] datetime NULL
+);
+
 INSERT INTO [dbo].[UserLevels] ([UserLevelID], [UserLevelName]) VALUES (-1, N'Administrator');
 INSERT INTO [dbo].[UserLevels] ([UserLevelID], [UserLevelName]) VALUES (0, N'Default');
 INSERT INTO [dbo].[Users] ([UserName], [Password], [FullName], [UserLevelID], [ParentUserID]) VALUES (N'admin', N'admin', N'Administrator', -1, NULL);

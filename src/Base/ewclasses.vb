@@ -112,13 +112,13 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     End Class
 
     '
-    ' Posted form; Index >= 0 reads the fields of grid row Index (x_Fld is posted as x<Index>_Fld)
+    ' Posted form; Index > 0 reads the fields of grid row Index (x_Fld is posted as x<Index>_Fld)
     '
     Public Class cFormObj
         Public Index As Integer = -1
 
         Private Function FormName(ByVal name As String) As String
-            If Index < 0 OrElse Not name.Contains("_") Then Return name
+            If Index <= 0 OrElse Not name.Contains("_") Then Return name
             Return name.Substring(0, name.IndexOf("_")) & Index & name.Substring(name.IndexOf("_"))
         End Function
 

@@ -61,7 +61,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' Name of the posted input, with the row index of a grid
         Private ReadOnly Property FormName(ByVal prefix As String) As String
             Get
-                Return prefix & IIf(Index < 0, "", Index.ToString()) & FldVar.Substring(1)
+                Return prefix & IIf(Index <= 0, "", Index.ToString()) & FldVar.Substring(1)
             End Get
         End Property
 
