@@ -63,9 +63,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     Public sSqlWrk As String
     Public sWhereWrk As String
 
-    ' User table
-    Public Users As cUsers
-
     ' Request-scoped objects
     Private Shared Property Item(ByVal Name As String) As Object
         Get

@@ -1,4 +1,5 @@
 Partial Class AspNetMaker9_Travel_System_Centralized
+    Public Users As cUsers
 
     Public Class cUsers
         Inherits cTable
