@@ -689,7 +689,6 @@ Public Class CompanyBranchContactDictionarylist
                 LoadFormValues()
                 If Not AddRow() Then Return False
             Next
-            ObjForm.Index = -1
             CompanyBranchContactDictionary.Grid_Inserted()
             SuccessMessage = Language.Phrase("InsertSuccess")
             Return True
@@ -718,7 +717,6 @@ Public Class CompanyBranchContactDictionarylist
                 LoadFormValues()
                 If Not EditRow() Then Return False
             Next
-            ObjForm.Index = -1
             CompanyBranchContactDictionary.Grid_Updated()
             SuccessMessage = Language.Phrase("UpdateSuccess")
             Return True
