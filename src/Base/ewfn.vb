@@ -13,12 +13,12 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     ' Query string value
     Public Shared Function ew_Get(ByVal name As String) As String
-        Return Convert.ToString(HttpContext.Current.Request.QueryString(name))
+        Return If(HttpContext.Current.Request.QueryString(name), "")
     End Function
 
     ' Form value
     Public Shared Function ew_Post(ByVal name As String) As String
-        Return Convert.ToString(HttpContext.Current.Request.Form(name))
+        Return If(HttpContext.Current.Request.Form(name), "")
     End Function
 
     Public Shared Property ew_Session(ByVal name As String) As Object
