@@ -16,7 +16,7 @@ Partial Public Class ClientCompanyadd
     '
     ' Page load
     '
-    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         ClientCompany_add = New cClientCompany_add(Me)
         ' CurrentPage must be set before Page_Init, which builds security and form objects against
         ' the current page.
@@ -32,7 +32,7 @@ Partial Public Class ClientCompanyadd
     '
     ' Page unload
     '
-    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Load may not have created the page object if the request failed early.
         If ClientCompany_add IsNot Nothing Then
             ClientCompany_add.Dispose()

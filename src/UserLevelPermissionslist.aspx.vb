@@ -624,8 +624,8 @@ Public Class UserLevelPermissionslist
                     StartRec = (nPageNo - 1) * DisplayRecs + 1
                     If StartRec <= 0 Then
                         StartRec = 1
-                    ElseIf StartRec >= (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1 Then
-                        StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1
+                    ElseIf StartRec >= ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1 Then
+                        StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1
                     End If
                     UserLevelPermissions.StartRecordNumber = StartRec
                 End If
@@ -641,12 +641,12 @@ Public Class UserLevelPermissionslist
             ElseIf StartRec > TotalRecs Then ' Avoid starting record > total records
                 ' VB integer division truncates toward zero, so with no records (TotalRecs 0) this
                 ' gives (-1 \ 20) * 20 + 1 = 1 rather than a negative start.
-                StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to last page first record
+                StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to last page first record
                 UserLevelPermissions.StartRecordNumber = StartRec
             ElseIf (StartRec - 1) Mod DisplayRecs <> 0 Then
                 ' A start that is off a page boundary is moved down to one. For example, start 35
                 ' at 20 per page becomes (34 \ 20) * 20 + 1 = 21.
-                StartRec = (StartRec - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to page boundary
+                StartRec = ((StartRec - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to page boundary
                 UserLevelPermissions.StartRecordNumber = StartRec
             End If
         End Sub
