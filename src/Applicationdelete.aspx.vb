@@ -257,7 +257,7 @@ Public Class Applicationdelete
             If ew_Get("ApplicationID") <> "" Then
                 arKeys = New String() {ew_Get("ApplicationID")}
             Else
-                arKeys = System.Web.HttpContext.Current.Request.Form.GetValues("key_m")
+                arKeys = ObjForm.GetValues("key_m")
             End If
 
             ' Build the filter; non-numeric keys are skipped

@@ -17,20 +17,17 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     Public Const EW_TABLE_REC_PER_PAGE As String = "recperpage"
     Public Const EW_TABLE_START_REC As String = "start"
     Public Const EW_TABLE_PAGE_NO As String = "pageno"
-    Public Const EW_TABLE_BASIC_SEARCH As String = "psearch"
     Public Const EW_TABLE_ADVANCED_SEARCH As String = "advsrch"
     Public Const EW_TABLE_SEARCH_WHERE As String = "searchwhere"
     Public Const EW_TABLE_WHERE As String = "where"
     Public Const EW_TABLE_ORDER_BY As String = "orderby"
     Public Const EW_TABLE_SORT As String = "sort"
     Public Const EW_TABLE_KEY As String = "key"
-    Public Const EW_TABLE_SHOW_MASTER As String = "showmaster"
     Public Const EW_TABLE_MASTER_TABLE As String = "MasterTable"
     Public Const EW_TABLE_RETURN_URL As String = "return"
     Public Const EW_CLIENT_VALIDATE As Boolean = True
     Public Const EW_DEBUG_ENABLED As Boolean = False
     Public Const EW_UPLOAD_DEST_PATH As String = "uploads/"
-    Public Const EW_DATE_SEPARATOR As String = "/"
 
     ' Data types
     Public Const EW_DATATYPE_NUMBER As Integer = 1
@@ -38,28 +35,20 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     Public Const EW_DATATYPE_STRING As Integer = 3
     Public Const EW_DATATYPE_BOOLEAN As Integer = 4
     Public Const EW_DATATYPE_MEMO As Integer = 5
-    Public Const EW_DATATYPE_BLOB As Integer = 6
     Public Const EW_DATATYPE_TIME As Integer = 7
-    Public Const EW_DATATYPE_GUID As Integer = 8
-    Public Const EW_DATATYPE_OTHER As Integer = 9
 
     ' Row types
-    Public Const EW_ROWTYPE_HEADER As Integer = 0
     Public Const EW_ROWTYPE_VIEW As Integer = 1
     Public Const EW_ROWTYPE_ADD As Integer = 2
     Public Const EW_ROWTYPE_EDIT As Integer = 3
     Public Const EW_ROWTYPE_SEARCH As Integer = 4
-    Public Const EW_ROWTYPE_MASTER As Integer = 5
     Public Const EW_ROWTYPE_AGGREGATEINIT As Integer = 6
-    Public Const EW_ROWTYPE_AGGREGATE As Integer = 7
 
     ' Markup work variables
     Public emptywrk As Boolean
     Public selwrk As String
     Public alwrk As ArrayList
     Public odwrk As OrderedDictionary
-    Public arwrk() As String
-    Public rowcntwrk As Integer
     Public sSqlWrk As String
     Public sWhereWrk As String
 
@@ -206,27 +195,9 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Get
         End Property
 
-        Public ReadOnly Property AspNetPage As AspNetMaker9_Travel_System_Centralized
-            Get
-                Return m_ParentPage
-            End Get
-        End Property
-
-        Public ReadOnly Property PageID As String
-            Get
-                Return m_PageID
-            End Get
-        End Property
-
         Public ReadOnly Property PageObjName As String
             Get
                 Return m_PageObjName
-            End Get
-        End Property
-
-        Public ReadOnly Property PageObjTypeName As String
-            Get
-                Return m_PageObjTypeName
             End Get
         End Property
 

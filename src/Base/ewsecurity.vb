@@ -17,8 +17,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     Public Class cAdvancedSecurity
         Public CurrentUserLevel As Integer
-        Public CurrentUserID As Object
-        Public CurrentParentUserID As Object
 
         Public Sub New(ByVal APage As AspNetMakerPage)
         End Sub
@@ -71,9 +69,8 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             CurrentUserLevel = TablePermission(table)
         End Sub
 
+        ' The user ID and parent user ID are kept in the session at login (CurrentUserID, CurrentParentUserID)
         Public Sub LoadUserID()
-            CurrentUserID = ew_Session(EW_SESSION_USER_ID)
-            CurrentParentUserID = ew_Session(EW_SESSION_PARENT_USER_ID)
         End Sub
 
         Public ReadOnly Property CanAdd As Boolean

@@ -50,7 +50,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public DbValue As Object = DBNull.Value
         Public Value As Object = DBNull.Value
         Public FileName As String = ""
-        Public ContentType As String = ""
         Public Action As String = ""
 
         Public Sub New(ByVal ATblVar As String, ByVal AFldVar As String)
@@ -76,7 +75,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 file.InputStream.Read(data, 0, data.Length)
                 Value = data
                 FileName = System.IO.Path.GetFileName(file.FileName)
-                ContentType = file.ContentType
             End If
             Return True
         End Function
@@ -285,7 +283,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public TableVar As String
         Public TableName As String
         Public SqlFrom As String
-        Public SqlWhere As String = ""
         Public SqlOrderBy As String = ""
         Public CurrentFilter As String = ""
         Public Fields As New OrderedDictionary
@@ -446,8 +443,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         End Property
 
         Private Function BuildSql(ByVal sSelect As String, ByVal sWhere As String, ByVal sOrderBy As String) As String
-            Dim sFilter As String = SqlWhere
-            ew_AddFilter(sFilter, sWhere)
+            Dim sFilter As String = sWhere
             Dim sSql As String = sSelect
             If sFilter <> "" Then sSql &= " WHERE " & sFilter
             If sOrderBy <> "" Then sSql &= " ORDER BY " & sOrderBy
