@@ -91,4 +91,19 @@ Public Class CompanylistTests
         Assert.DoesNotContain("fCompanylistsrch", r.Body)
         Assert.Equal("n1,n2,n3,n4", Names(r.Body))
     End Sub
+
+    ' The search form's Country and City lists are filled by ewlookup.aspx, from the SQL that the page sends encrypted
+    <Fact>
+    Public Sub SearchListsAreFilledFromTheLookupByTheChosenCountry()
+        Dim c = SiteClient.LoggedIn("admin", "admin")
+        Dim body = c.Get("Companylist.aspx?cmd=reset").Body
+        Dim sql = Function(id As String) Regex.Match(body, "id=""s_" & id & """ value=""([^""]+)""").Groups(1).Value
+        Dim cities = c.Post("ewlookup.aspx", "s", sql("x_CityID"), "f", CStr(CountryA)).Body
+        Assert.Matches("^<option value=""" & CityA1 & """>" & Tag & "A1</option>\s*<option value=""\d+"">" & Tag & "A2</option>\s*$", cities)
+        Assert.Equal("", c.Post("ewlookup.aspx", "s", sql("x_CityID"), "f", "").Body.Trim())
+        Assert.DoesNotContain(Tag & "B1", c.Post("ewlookup.aspx", "s", sql("x_CityID"), "f", CountryA & ") OR (1=1").Body)
+        Dim countries = c.Post("ewlookup.aspx", "s", sql("x_CountryID"), "f", "").Body
+        Assert.Contains(">" & Tag & "A</option>", countries)
+        Assert.Contains(">" & Tag & "B</option>", countries)
+    End Sub
 End Class

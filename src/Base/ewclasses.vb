@@ -270,6 +270,8 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     ' TEA (tiny encryption algorithm), for values sent to the browser and back
     '
     Public Class cTEA
+        Private Const Delta As UInteger = &H9E3779B9UI
+
         Public Shared Function Encrypt(ByVal data As String, ByVal key As String) As String
             If data = "" Then Return ""
             Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(data)
@@ -277,22 +279,14 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             For i As Integer = 0 To bytes.Length - 1
                 v(i \ 4) = v(i \ 4) Or (CUInt(bytes(i)) << ((i Mod 4) * 8))
             Next
-            Dim kb() As Byte = System.Text.Encoding.UTF8.GetBytes(key.PadRight(16).Substring(0, 16))
-            Dim k(3) As UInteger
-            For i As Integer = 0 To 15
-                k(i \ 4) = k(i \ 4) Or (CUInt(kb(i)) << ((i Mod 4) * 8))
-            Next
+            Dim k() As UInteger = KeyWords(key)
             ' Corrected block TEA over the whole array
             Dim n As Integer = v.Length
-            Dim z As UInteger = v(n - 1), y As UInteger, sum As UInteger = 0, e As UInteger
-            Const delta As UInteger = &H9E3779B9UI
+            Dim z As UInteger = v(n - 1), sum As UInteger = 0
             For q As Integer = 1 To 6 + 52 \ n
-                sum = CUInt((CULng(sum) + delta) And &HFFFFFFFFUL)
-                e = (sum >> 2) And 3UI
+                sum = CUInt((CULng(sum) + Delta) And &HFFFFFFFFUL)
                 For p As Integer = 0 To n - 1
-                    y = v((p + 1) Mod n)
-                    Dim mx As ULong = ((CULng((z >> 5) Xor (y << 2)) + CULng((y >> 3) Xor (z << 4))) And &HFFFFFFFFUL) Xor ((CULng(sum Xor y) + CULng(k((p And 3) Xor e) Xor z)) And &HFFFFFFFFUL)
-                    v(p) = CUInt((CULng(v(p)) + mx) And &HFFFFFFFFUL)
+                    v(p) = CUInt((CULng(v(p)) + MX(sum, v((p + 1) Mod n), z, p, k)) And &HFFFFFFFFUL)
                     z = v(p)
                 Next
             Next
@@ -301,6 +295,44 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 BitConverter.GetBytes(v(i)).CopyTo(result, i * 4)
             Next
             Return Convert.ToBase64String(result).Replace("+", "-").Replace("/", "_").Replace("=", "")
+        End Function
+
+        ' The reverse of Encrypt with the same key
+        Public Shared Function Decrypt(ByVal data As String, ByVal key As String) As String
+            If data = "" Then Return ""
+            Dim s As String = data.Replace("-", "+").Replace("_", "/")
+            Dim bytes() As Byte = Convert.FromBase64String(s.PadRight(s.Length + (4 - s.Length Mod 4) Mod 4, "="c))
+            Dim n As Integer = bytes.Length \ 4
+            Dim v(n - 1) As UInteger
+            For i As Integer = 0 To n - 1
+                v(i) = BitConverter.ToUInt32(bytes, i * 4)
+            Next
+            Dim k() As UInteger = KeyWords(key)
+            Dim sum As UInteger = CUInt((CULng(6 + 52 \ n) * Delta) And &HFFFFFFFFUL)
+            While sum <> 0
+                For p As Integer = n - 1 To 0 Step -1
+                    v(p) = CUInt((CULng(v(p)) + &H100000000UL - MX(sum, v((p + 1) Mod n), v((p + n - 1) Mod n), p, k)) And &HFFFFFFFFUL)
+                Next
+                sum = CUInt((CULng(sum) + &H100000000UL - Delta) And &HFFFFFFFFUL)
+            End While
+            For i As Integer = 0 To n - 1
+                BitConverter.GetBytes(v(i)).CopyTo(bytes, i * 4)
+            Next
+            Return System.Text.Encoding.UTF8.GetString(bytes, 0, n * 4).TrimEnd(Chr(0))
+        End Function
+
+        Private Shared Function KeyWords(ByVal key As String) As UInteger()
+            Dim kb() As Byte = System.Text.Encoding.UTF8.GetBytes(key.PadRight(16).Substring(0, 16))
+            Dim k(3) As UInteger
+            For i As Integer = 0 To 15
+                k(i \ 4) = k(i \ 4) Or (CUInt(kb(i)) << ((i Mod 4) * 8))
+            Next
+            Return k
+        End Function
+
+        Private Shared Function MX(ByVal sum As UInteger, ByVal y As UInteger, ByVal z As UInteger, ByVal p As Integer, ByVal k() As UInteger) As UInteger
+            Dim e As UInteger = (sum >> 2) And 3UI
+            Return CUInt((((CULng((z >> 5) Xor (y << 2)) + CULng((y >> 3) Xor (z << 4))) And &HFFFFFFFFUL) Xor ((CULng(sum Xor y) + CULng(k((p And 3) Xor e) Xor z)) And &HFFFFFFFFUL)) And &HFFFFFFFFUL)
         End Function
     End Class
 End Class
