@@ -659,23 +659,34 @@ Public Class CompanyBranchContactDictionarylist
         End Function
 
         '
-        ' Grid insert: validate every filled row, then insert them for the master branch
+        ' Validate the posted grid rows and return the indexes of those to save, or Nothing when one is
+        ' not valid. A blank row is skipped in a grid add, and in a grid edit when it was added there
+        ' (k_action insert).
         '
-        Public Function GridInsert() As Boolean
+        Private Function ValidRowIndexes(ByVal bGridAdd As Boolean) As List(Of Integer)
             ObjForm.Index = -1
             Dim iKeyCount As Integer = ew_ConvertToInt(ObjForm.GetValue("key_count"))
             Dim rowIndexes As New List(Of Integer)
             For i As Integer = 1 To iKeyCount
                 ObjForm.Index = i
-                If Not ObjForm.HasValue("k_blankrow") AndAlso Not EmptyRow() Then
+                If Not ObjForm.HasValue("k_blankrow") AndAlso Not ((bGridAdd OrElse ObjForm.GetValue("k_action") = "insert") AndAlso EmptyRow()) Then
                     LoadFormValues()
                     If Not ValidateForm() Then
                         FailureMessage = gsFormError
-                        Return False
+                        Return Nothing
                     End If
                     rowIndexes.Add(i)
                 End If
             Next
+            Return rowIndexes
+        End Function
+
+        '
+        ' Grid insert: validate every filled row, then insert them for the master branch
+        '
+        Public Function GridInsert() As Boolean
+            Dim rowIndexes As List(Of Integer) = ValidRowIndexes(True)
+            If rowIndexes Is Nothing Then Return False
             If rowIndexes.Count = 0 Then
                 FailureMessage = Language.Phrase("NoAddRecord")
                 Return False
@@ -695,27 +706,20 @@ Public Class CompanyBranchContactDictionarylist
         End Function
 
         '
-        ' Grid update: validate every posted row, then save them
+        ' Grid update: validate every posted row, then save them; a row added in the grid (k_action
+        ' insert) is inserted for the master branch
         '
         Public Function GridUpdate() As Boolean
-            ObjForm.Index = -1
-            Dim iKeyCount As Integer = ew_ConvertToInt(ObjForm.GetValue("key_count"))
-            For i As Integer = 1 To iKeyCount
-                ObjForm.Index = i
-                LoadFormValues()
-                If Not ValidateForm() Then
-                    FailureMessage = gsFormError
-                    Return False
-                End If
-            Next
+            Dim rowIndexes As List(Of Integer) = ValidRowIndexes(False)
+            If rowIndexes Is Nothing Then Return False
             If Not CompanyBranchContactDictionary.Grid_Updating() Then
                 FailureMessage = Language.Phrase("UpdateCancelled")
                 Return False
             End If
-            For i As Integer = 1 To iKeyCount
+            For Each i As Integer In rowIndexes
                 ObjForm.Index = i
                 LoadFormValues()
-                If Not EditRow() Then Return False
+                If Not If(ObjForm.GetValue("k_action") = "insert", AddRow(), EditRow()) Then Return False
             Next
             CompanyBranchContactDictionary.Grid_Updated()
             SuccessMessage = Language.Phrase("UpdateSuccess")

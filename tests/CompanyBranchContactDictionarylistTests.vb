@@ -62,6 +62,20 @@ Public Class CompanyBranchContactDictionarylistTests
     End Sub
 
     <Fact>
+    Public Sub RowAddedInGridEditIsInsertedAndABlankOneSkipped()
+        Dim n = DateTime.Now.Ticks
+        Dim branch = NewBranch("Branch" & n)
+        Dim id = NewEntry(branch, "Keep" & n, 1)
+        Dim c = SiteClient.LoggedIn("admin", "admin")
+        Assert.Contains("ew_AddGridRow(this)", c.Get(Page & "?showmaster=CompanyBranch&BranchID=" & branch & "&a=gridedit").Body)
+
+        Dim r = Grid(c, "gridupdate", Row(1, CStr(id), "", "Changed" & n, "1", False),
+            Row(2, "", "", "New" & n, "2", False).Concat({"k2_action", "insert"}).ToArray(), Row(3, "", "", "", "", False).Concat({"k3_action", "insert"}).ToArray())
+        Assert.Contains("Update succeeded", r.Body)
+        Assert.Equal({"Changed" & n, "New" & n}, Entries(branch).Select(Function(x) CStr(x("Title"))))
+    End Sub
+
+    <Fact>
     Public Sub BadRowIsRefusedAndGridComesBackWithTypedValues()
         Dim n = DateTime.Now.Ticks
         Dim branch = NewBranch("Branch" & n)

@@ -72,7 +72,8 @@ function ew_SubmitForm(page, f) {
 	return false;
 }
 
-// Add a grid row: copy the template row ($rowindex$) under the next row index and raise key_count
+// Add a grid row: copy the template row ($rowindex$) under the next row index, with its action insert
+// (k<row>_action, read by the grid edit), and raise key_count
 function ew_AddGridRow(lnk) {
 	var tpl = lnk.closest(".ewGridContent").querySelector("tr.ewTemplate");
 	var keycount = tpl.closest("form").elements["key_count"];
@@ -82,6 +83,7 @@ function ew_AddGridRow(lnk) {
 	row.className = "";
 	row.id = tpl.id.replace(/^r0_/, "r" + index + "_");
 	row.setAttribute("data-rowindex", index);
+	row.cells[0].insertAdjacentHTML("beforeend", '<input type="hidden" name="k' + index + '_action" value="insert" />');
 	tpl.parentNode.insertBefore(row, tpl);
 	keycount.value = index;
 }

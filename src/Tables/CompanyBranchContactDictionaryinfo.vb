@@ -34,7 +34,6 @@ Partial Class AspNetMaker9_Travel_System_Centralized
             Date_Edit = NewField("Date_Edit", EW_DATATYPE_DATE) : Date_Edit.FldDateTimeFormat = 11
             AddKey(DictionaryID)
             SqlOrderBy = "[Sort] ASC"
-            AllowAddDeleteRow = False
         End Sub
 
         ' Master/detail link: the key of the master CompanyBranch is kept in session
