@@ -6,7 +6,7 @@ function ew_Sort(e, url, type) {
 
 // Phrases of the client scripts
 var ewLanguage = {
-	Phrases: { EnterRequiredField: "Please enter required field" },
+	Phrases: { EnterRequiredField: "Please enter required field", HideHighlight: "Hide highlight", ShowHighlight: "Show highlight" },
 	Phrase: function(id) {
 		return this.Phrases[id] || id;
 	}
@@ -93,6 +93,17 @@ function ew_ToggleSearchPanel(page) {
 	var show = panel.style.display == "none";
 	panel.style.display = show ? "" : "none";
 	document.getElementById(page.Name + "_SearchImage").src = "aspximages/" + (show ? "collapse" : "expand") + ".gif";
+}
+
+// Hide the highlight of the search values (the elements of the class name), or show it again; the link tells which comes next
+function ew_ToggleHighlight(page, lnk, name) {
+	var hide = !page.HighlightHidden;
+	if (hide)
+		page.Highlights = Array.prototype.slice.call(document.getElementsByClassName(name));
+	for (var i = 0; i < page.Highlights.length; i++)
+		page.Highlights[i].classList.toggle(name, !hide);
+	page.HighlightHidden = hide;
+	lnk.innerHTML = ewLanguage.Phrase(hide ? "ShowHighlight" : "HideHighlight");
 }
 
 // Row classes, named by the table's data-rowhighlightclass, data-roweditclass and data-rowselectclass
