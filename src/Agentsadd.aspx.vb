@@ -1123,7 +1123,7 @@ Partial Public Class Agentsadd
                 Agents.GoogleMap.SetDbValue(rsIns, Agents.GoogleMap.CurrentValue, DBNull.Value, False)
 
                 ' Field Show
-                Agents.Show.SetDbValue(rsIns, (Agents.Show.CurrentValue <> "" AndAlso Not IsDBNull(Agents.Show.CurrentValue)), False, False)
+                Agents.Show.SetDbValue(rsIns, ew_ConvertToBool(Agents.Show.CurrentValue), False, False)
 
                 ' Field UserID_Add
                 Agents.UserID_Add.DbValue = CurrentUserID()

@@ -506,8 +506,8 @@ Public Class Companylist
                 ' restored later.
                 If ew_Empty(sSrchAdvanced) Then ResetAdvancedSearchParms()
                 Company.SearchWhere = SearchWhere
-                ' A restored search restarts paging at the first record.
-                If RestoreSearch Then
+                ' A new search restarts paging at the first record; a restored one keeps its page.
+                If Not RestoreSearch Then
                     StartRec = 1
                     Company.StartRecordNumber = StartRec
                 End If
@@ -815,7 +815,7 @@ Public Class Companylist
             If ew_NotEmpty(Company.Date_Add.AdvancedSearch.SearchValue) Then bRestore = False
             If ew_NotEmpty(Company.UserID_Edit.AdvancedSearch.SearchValue) Then bRestore = False
             If ew_NotEmpty(Company.Date_Edit.AdvancedSearch.SearchValue) Then bRestore = False
-            ' Page_Main reads RestoreSearch to restart at the first record when a restored search
+            ' Page_Main reads RestoreSearch to restart at the first record when a new search
             ' is in force.
             RestoreSearch = bRestore
 

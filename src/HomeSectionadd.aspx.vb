@@ -708,13 +708,13 @@ Public Class HomeSectionadd
                 ' Field Sort_EN
                 HomeSection.Sort_EN.SetDbValue(rsIns, HomeSection.Sort_EN.CurrentValue, 0, False)
                 ' Field Show_AR
-                HomeSection.Show_AR.SetDbValue(rsIns, (HomeSection.Show_AR.CurrentValue <> "" AndAlso Not IsDBNull(HomeSection.Show_AR.CurrentValue)), False, False)
+                HomeSection.Show_AR.SetDbValue(rsIns, ew_ConvertToBool(HomeSection.Show_AR.CurrentValue), False, False)
                 ' Field Show_EN
-                HomeSection.Show_EN.SetDbValue(rsIns, (HomeSection.Show_EN.CurrentValue <> "" AndAlso Not IsDBNull(HomeSection.Show_EN.CurrentValue)), False, False)
+                HomeSection.Show_EN.SetDbValue(rsIns, ew_ConvertToBool(HomeSection.Show_EN.CurrentValue), False, False)
                 ' Field Special_AR
-                HomeSection.Special_AR.SetDbValue(rsIns, (HomeSection.Special_AR.CurrentValue <> "" AndAlso Not IsDBNull(HomeSection.Special_AR.CurrentValue)), False, False)
+                HomeSection.Special_AR.SetDbValue(rsIns, ew_ConvertToBool(HomeSection.Special_AR.CurrentValue), False, False)
                 ' Field Special_EN
-                HomeSection.Special_EN.SetDbValue(rsIns, (HomeSection.Special_EN.CurrentValue <> "" AndAlso Not IsDBNull(HomeSection.Special_EN.CurrentValue)), False, False)
+                HomeSection.Special_EN.SetDbValue(rsIns, ew_ConvertToBool(HomeSection.Special_EN.CurrentValue), False, False)
             Catch ex As Exception
                 FailureMessage = ex.Message
                 Return False

@@ -764,6 +764,7 @@ Public Class UserLevelPermissionslist
                     LoadRowValues(OldRecordset) ' Load row values
                     Return True
                 End If
+                bValidKey = False
             Else
                 OldRecordset = Nothing
             End If

@@ -21,11 +21,12 @@ Public Class AgentsaddTests
         Assert.Contains("name=""x_Show"" id=""x_Show"" value=""1"" checked=""checked""", r.Body)
 
         For Each n In {"One", "Two"}
-            r = c.Post("Agentsadd.aspx", "a_add", "A", "x_AgentName_Unused", "Agent" & n & t, "x_CountryID", CStr(a), "x_Show", "1", "x_UserID_Add", "999", "x_Date_Add", "2000-01-01")
+            r = c.Post("Agentsadd.aspx", "a_add", "A", "x_AgentName_Unused", "Agent" & n & t, "x_CountryID", CStr(a), "x_Show", If(n = "One", "1", "0"), "x_UserID_Add", "999", "x_Date_Add", "2000-01-01")
             Assert.Equal(302, r.Status)
             Assert.EndsWith("/Admin/Agentslist.aspx", r.Location)
             Dim row = Db.Rows("SELECT * FROM [dbo].[Agents] WHERE [AgentName_Unused] = @p0", "Agent" & n & t).Single()
             Assert.Equal(a, CInt(row("CountryID")))
+            Assert.Equal(n = "One", CBool(row("Show")))
             Assert.Equal(uid, CInt(row("UserID_Add")))
             Assert.InRange(CDate(row("Date_Add")), DateTime.Now.AddMinutes(-2), DateTime.Now.AddMinutes(2))
         Next

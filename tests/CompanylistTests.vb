@@ -65,6 +65,9 @@ Public Class CompanylistTests
         Dim r = c.Get("Companylist.aspx?pageno=9")
         Assert.Equal("n3", Names(r.Body))
         Assert.Contains("Records&nbsp;3&nbsp;to&nbsp;3&nbsp;of&nbsp;3", r.Body)
+        ' The restored search keeps its page; a new one starts at the first
+        Assert.Equal("n3", Names(c.Get("Companylist.aspx").Body))
+        Assert.Equal("n1,n2", Names(c.Get("Companylist.aspx?x_CountryID=" & CountryA).Body))
         r = c.Get("Companylist.aspx?RecPerPage=ALL")
         Assert.Equal("n1,n2,n3", Names(r.Body))
         Assert.Contains("<option value=""ALL"" selected=""selected"">", r.Body)

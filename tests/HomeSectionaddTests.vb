@@ -17,7 +17,7 @@ Public Class HomeSectionaddTests
         Dim bytes = New Byte() {137, 80, 78, 71, 1, 2, 3}
         Dim site = SiteClient.LoggedIn("admin", "admin")
         Dim r = site.PostFile("HomeSectionadd.aspx", "x_Photo", photo, bytes, "a_add", "A", "a_Photo", "3", "x_Title_AR", title,
-                              "x_Title_EN", "T", "x_LinkAR", "/ar", "x_Sort_AR", "2", "x_Sort_EN", "3", "x_Show_AR", "1")
+                              "x_Title_EN", "T", "x_LinkAR", "/ar", "x_Sort_AR", "2", "x_Sort_EN", "3", "x_Show_AR", "1", "x_Show_EN", "0")
         Assert.Equal(302, r.Status)
         Assert.EndsWith("/Admin/HomeSectionlist.aspx", r.Location)
         Dim row = Db.Rows("SELECT * FROM [dbo].[HomeSection] WHERE [Title_AR] = @p0", title).Single()
