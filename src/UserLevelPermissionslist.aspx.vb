@@ -788,9 +788,9 @@ Public Class UserLevelPermissionslist
             ' Call Row Rendering event
             UserLevelPermissions.Row_Rendering()
 
-            ' Row type 1 fills in the view values and link attributes. Other row types keep
+            ' A view row fills in the view values and link attributes. Other row types keep
             ' whatever values they already hold.
-            If UserLevelPermissions.RowType = 1 Then ' View row
+            If UserLevelPermissions.RowType = EW_ROWTYPE_VIEW Then ' View row
 
                 ' UserLevelID
                 UserLevelPermissions.UserLevelID.ViewValue = UserLevelPermissions.UserLevelID.CurrentValue
@@ -821,7 +821,7 @@ Public Class UserLevelPermissionslist
             End If
 
             ' Call Row Rendered event
-            If UserLevelPermissions.RowType <> 6 Then
+            If UserLevelPermissions.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 UserLevelPermissions.Row_Rendered()
             End If
         End Sub

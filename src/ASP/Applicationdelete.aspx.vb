@@ -115,7 +115,7 @@ Public Class Applicationdelete
             Application.ResetAttrs()
             ' The row type must be set before loading and rendering, so the values are formatted
             ' for viewing.
-            Application.RowType = 1 ' View record
+            Application.RowType = EW_ROWTYPE_VIEW ' View record
             Application_delete.LoadRowValues(Application_delete.Recordset)
             Application_delete.RenderRow()
             __w.Write(vbCrLf & vbTab & "<tr")

@@ -560,10 +560,10 @@ Public Class CompanyBranchContactDictionarylist
             ElseIf Not CompanyBranchContactDictionary.AllowAddDeleteRow AndAlso CompanyBranchContactDictionary_list.StopRec = 0 Then
                 CompanyBranchContactDictionary_list.StopRec = CompanyBranchContactDictionary.GridAddRowCount
             End If
-            ' A render pass with RowType 6 is made once, after clearing attributes, before any
+            ' An aggregate-init render pass is made once, after clearing attributes, before any
             ' data row. Each data row then sets its own RowType and calls ResetAttrs again, so
             ' nothing from this pass carries into the rows.
-            CompanyBranchContactDictionary.RowType = 6
+            CompanyBranchContactDictionary.RowType = EW_ROWTYPE_AGGREGATEINIT
             CompanyBranchContactDictionary.ResetAttrs()
             CompanyBranchContactDictionary_list.RenderRow()
             ' RowCnt numbers the drawn rows from 1 and names the row anchors. In gridadd and
@@ -615,12 +615,12 @@ Public Class CompanyBranchContactDictionarylist
                     Else
                         CompanyBranchContactDictionary_list.LoadRowValues(CompanyBranchContactDictionary_list.Recordset)
                     End If
-                    ' RowType 1 draws read-only values. RowType 2 draws inputs for a new row, each
-                    ' with an o-prefixed hidden old value. RowType 3 draws inputs for an existing
-                    ' row plus its hidden DictionaryID. gridadd makes every row 2; gridedit makes
-                    ' rows whose action is insert 2 and all others 3.
-                    CompanyBranchContactDictionary.RowType = 1
-                    If CompanyBranchContactDictionary.CurrentAction = "gridadd" Then CompanyBranchContactDictionary.RowType = 2
+                    ' A view row draws read-only values. An add row draws inputs for a new row, each
+                    ' with an o-prefixed hidden old value. An edit row draws inputs for an existing
+                    ' row plus its hidden DictionaryID. gridadd makes every row an add row; gridedit makes
+                    ' rows whose action is insert add rows and all others edit rows.
+                    CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW
+                    If CompanyBranchContactDictionary.CurrentAction = "gridadd" Then CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD
                     ' After a cancelled gridadd post, rows show what the user typed. The exception
                     ' is rows posted with k_blankrow, which fall back to the defaults loaded
                     ' above.
@@ -630,22 +630,22 @@ Public Class CompanyBranchContactDictionarylist
                         ' ones, so rejected input is shown again for correction.
                         If CompanyBranchContactDictionary.EventCancelled Then CompanyBranchContactDictionary_list.RestoreCurrentRowFormValues(CompanyBranchContactDictionary_list.RowIndex)
                         If CompanyBranchContactDictionary_list.RowAction = "insert" Then
-                            CompanyBranchContactDictionary.RowType = 2
+                            CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD
                         Else
-                            CompanyBranchContactDictionary.RowType = 3
+                            CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT
                         End If
                     End If
                     If CompanyBranchContactDictionary.CurrentAction = "gridedit" Then
-                        If CompanyBranchContactDictionary.RowType = 3 OrElse CompanyBranchContactDictionary.RowType = 2 Then
+                        If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT OrElse CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                             If CompanyBranchContactDictionary.EventCancelled Then CompanyBranchContactDictionary_list.RestoreCurrentRowFormValues(CompanyBranchContactDictionary_list.RowIndex)
                         End If
                     End If
                     ' EditRowCnt counts only rows drawn for editing an existing record, not new
                     ' rows.
-                    If CompanyBranchContactDictionary.RowType = 3 Then
+                    If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                         CompanyBranchContactDictionary_list.EditRowCnt += 1
                     End If
-                    If CompanyBranchContactDictionary.RowType = 2 OrElse CompanyBranchContactDictionary.RowType = 3 Then
+                    If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD OrElse CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                         ' Only the edit action adds this.edit=true to the row script and the
                         ' ewTableEditRow class. Grid add and grid edit rows get the plain
                         ' handlers.
@@ -679,7 +679,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.LanguageID.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 ' The select is named with the row number, for example
                                 ' x2_LanguageID. EditValue, when it is a list, holds option pairs
                                 ' with the value at index 0 and the caption at index 1. The option
@@ -726,7 +726,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(""" />" & vbCrLf)
                             End If
                             ' Edit rows get the same option list but no o-field for LanguageID.
-                            If CompanyBranchContactDictionary.RowType = 3 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                                 __w.Write(vbCrLf & "<select id=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_LanguageID"" name=""x")
@@ -757,7 +757,7 @@ Public Class CompanyBranchContactDictionarylist
                                 If emptywrk Then CompanyBranchContactDictionary.LanguageID.OldValue = ""
                                 __w.Write(vbCrLf & "</select>" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.LanguageID.ViewAttributes)
                                 __w.Write(">")
@@ -772,7 +772,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(CompanyBranchContactDictionary_list.PageObjName & "_row_" & CompanyBranchContactDictionary_list.RowCnt)
                             __w.Write("""></a>" & vbCrLf)
                             ' New rows carry only the old DictionaryID in an o-field.
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 __w.Write(vbCrLf & "<input type=""hidden"" name=""o")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_DictionaryID"" id=""o")
@@ -783,7 +783,7 @@ Public Class CompanyBranchContactDictionarylist
                             End If
                             ' Edit rows post the current DictionaryID in an x-field, which ties
                             ' the posted row to its stored record.
-                            If CompanyBranchContactDictionary.RowType = 3 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                                 __w.Write(vbCrLf & "<input type=""hidden"" name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_DictionaryID"" id=""x")
@@ -798,7 +798,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.Title.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 __w.Write(vbCrLf & "<input type=""text"" name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Title"" id=""x")
@@ -815,7 +815,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.Title.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                                 __w.Write(vbCrLf & "<input type=""text"" name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Title"" id=""x")
@@ -826,7 +826,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(CompanyBranchContactDictionary.Title.EditAttributes)
                                 __w.Write(" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.Title.ViewAttributes)
                                 __w.Write(">")
@@ -839,7 +839,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.Details.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 __w.Write(vbCrLf & "<textarea name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Details"" id=""x")
@@ -876,7 +876,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.Details.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                                 __w.Write(vbCrLf & "<textarea name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Details"" id=""x")
@@ -899,7 +899,7 @@ Public Class CompanyBranchContactDictionarylist
                                 End If
                                 __w.Write(vbCrLf & "-->" & vbCrLf & "</script>" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.Details.ViewAttributes)
                                 __w.Write(">")
@@ -912,7 +912,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.Sort.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 __w.Write(vbCrLf & "<input type=""text"" name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Sort"" id=""x")
@@ -929,7 +929,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.Sort.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                                 __w.Write(vbCrLf & "<input type=""text"" name=""x")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Sort"" id=""x")
@@ -940,7 +940,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(CompanyBranchContactDictionary.Sort.EditAttributes)
                                 __w.Write(" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.Sort.ViewAttributes)
                                 __w.Write(">")
@@ -953,7 +953,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.Show.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 ' The checkbox posts 1 only when ticked. An unticked box sends no
                                 ' x_Show at all, so only the hidden o_Show arrives for that row.
                                 If ew_SameStr(CompanyBranchContactDictionary.Show.CurrentValue, "1") Then
@@ -977,7 +977,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.Show.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then
                                 If ew_SameStr(CompanyBranchContactDictionary.Show.CurrentValue, "1") Then
                                     selwrk = " checked=""checked"""
                                 Else
@@ -992,7 +992,7 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(CompanyBranchContactDictionary.Show.EditAttributes)
                                 __w.Write(" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 ' View rows show Show as a disabled checkbox, ticked only when the
                                 ' value is exactly "1". Any other value, including an empty one,
                                 ' shows it unticked.
@@ -1012,7 +1012,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.UserID_Add.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 ' Audit columns have no inputs. New rows carry only the hidden old
                                 ' value; edit rows show an empty cell.
                                 __w.Write(vbCrLf & "&nbsp;" & vbCrLf & "<input type=""hidden"" name=""o")
@@ -1023,8 +1023,8 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.UserID_Add.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.UserID_Add.ViewAttributes)
                                 __w.Write(">")
@@ -1037,7 +1037,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.Date_Add.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 ' Date columns of new rows carry two old values: fo holds OldValue
                                 ' passed through ew_FormatDateTime with format 11, and o holds
                                 ' OldValue unformatted.
@@ -1055,8 +1055,8 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.Date_Add.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.Date_Add.ViewAttributes)
                                 __w.Write(">")
@@ -1069,7 +1069,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.UserID_Edit.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 __w.Write(vbCrLf & "&nbsp;" & vbCrLf & "<input type=""hidden"" name=""o")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_UserID_Edit"" id=""o")
@@ -1078,8 +1078,8 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.UserID_Edit.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.UserID_Edit.ViewAttributes)
                                 __w.Write(">")
@@ -1092,7 +1092,7 @@ Public Class CompanyBranchContactDictionarylist
                             __w.Write(vbCrLf & vbTab & vbTab & "<td")
                             __w.Write(CompanyBranchContactDictionary.Date_Edit.CellAttributes)
                             __w.Write(">" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 2 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD Then
                                 __w.Write(vbCrLf & "&nbsp;" & vbCrLf & "<input type=""hidden"" name=""fo")
                                 __w.Write(CompanyBranchContactDictionary_list.RowIndex)
                                 __w.Write("_Date_Edit"" id=""fo")
@@ -1107,8 +1107,8 @@ Public Class CompanyBranchContactDictionarylist
                                 __w.Write(ew_HtmlEncode(CompanyBranchContactDictionary.Date_Edit.OldValue))
                                 __w.Write(""" />" & vbCrLf)
                             End If
-                            If CompanyBranchContactDictionary.RowType = 3 Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
-                            If CompanyBranchContactDictionary.RowType = 1 Then
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_EDIT Then __w.Write(vbCrLf & "&nbsp;" & vbCrLf)
+                            If CompanyBranchContactDictionary.RowType = EW_ROWTYPE_VIEW Then
                                 __w.Write(vbCrLf & "<div")
                                 __w.Write(CompanyBranchContactDictionary.Date_Edit.ViewAttributes)
                                 __w.Write(">")
@@ -1137,9 +1137,9 @@ Public Class CompanyBranchContactDictionarylist
                     CompanyBranchContactDictionary.RowAttrs("data-rowindex") = CompanyBranchContactDictionary_list.RowIndex
                     CompanyBranchContactDictionary.RowAttrs("id") = "r" & CompanyBranchContactDictionary_list.RowIndex & "_CompanyBranchContactDictionary"
                 End If
-                ' The extra row is drawn as a new row (RowType 2), so each field has its
+                ' The extra row is drawn as a new row (EW_ROWTYPE_ADD), so each field has its
                 ' o-prefixed old value.
-                CompanyBranchContactDictionary.RowType = 2
+                CompanyBranchContactDictionary.RowType = EW_ROWTYPE_ADD
                 CompanyBranchContactDictionary_list.RenderRow()
                 CompanyBranchContactDictionary_list.RenderListOptions()
                 ' These values are set after RenderRow and RenderListOptions, so they are the ones

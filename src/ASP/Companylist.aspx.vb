@@ -57,7 +57,7 @@ Namespace ASP
                     __w.Write(Language.Phrase("Search"))
                     Me.WriteUTF8ResourceString(__w, 1402, 258, True)
                     If gsSearchError = "" Then Company_list.LoadAdvancedSearch()
-                    DirectCast(Company, cTable).RowType = 4
+                    DirectCast(Company, cTable).RowType = EW_ROWTYPE_SEARCH
                     DirectCast(Company, cTable).ResetAttrs()
                     Company_list.RenderRow()
                     __w.Write(vbCrLf & "<div id=""xsr_1"" class=""ewCssTableRow"">" & vbCrLf & vbTab & "<span id=""xsc_CountryID"" class=""ewCssTableCell"">" & vbCrLf & vbTab & vbTab & "<span class=""ewSearchCaption"">")
@@ -442,7 +442,7 @@ Namespace ASP
                 ElseIf Not Company.AllowAddDeleteRow AndAlso Company_list.StopRec = 0 Then
                     Company_list.StopRec = Company.GridAddRowCount
                 End If
-                DirectCast(Company, cTable).RowType = 6
+                DirectCast(Company, cTable).RowType = EW_ROWTYPE_AGGREGATEINIT
                 DirectCast(Company, cTable).ResetAttrs()
                 Company_list.RenderRow()
                 Company_list.RowCnt = 0
@@ -459,7 +459,7 @@ Namespace ASP
                         Else
                             Company_list.LoadRowValues(Company_list.Recordset)
                         End If
-                        DirectCast(Company, cTable).RowType = 1
+                        DirectCast(Company, cTable).RowType = EW_ROWTYPE_VIEW
                         ew_SetAttr(DirectCast(Company, cTable).RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
                         Company_list.RenderRow()
                         Company_list.RenderListOptions()
