@@ -207,28 +207,28 @@ Partial Public Class Agentsadd
         End Function
 
         ' Property to access the parent Page
-        Public Shadows ReadOnly Property AspNetPage As Agentsadd
+        Public ReadOnly Property AspNetPage As Agentsadd
             Get
                 Return m_ParentPage
             End Get
         End Property
 
         ' Table Agents
-        Public Property Agents As AspNetMaker9_Travel_System_Centralized.cAgents
+        Public Property Agents As cAgents
             Get
                 Return ParentPage.Agents
             End Get
-            Set(v As AspNetMaker9_Travel_System_Centralized.cAgents)
+            Set(v As cAgents)
                 ParentPage.Agents = v
             End Set
         End Property
 
         ' Table Users
-        Public Property Users As AspNetMaker9_Travel_System_Centralized.cUsers
+        Public Property Users As cUsers
             Get
                 Return ParentPage.Users
             End Get
-            Set(v As AspNetMaker9_Travel_System_Centralized.cUsers)
+            Set(v As cUsers)
                 ParentPage.Users = v
             End Set
         End Property

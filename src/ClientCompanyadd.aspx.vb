@@ -326,7 +326,7 @@ Partial Public Class ClientCompanyadd
 
             ' Process form if post back
             If ew_NotEmpty(ObjForm.GetValue("a_add")) Then
-                ClientCompany.CurrentAction = CStr(ObjForm.GetValue("a_add")) ' Get form action
+                ClientCompany.CurrentAction = ObjForm.GetValue("a_add") ' Get form action
                 ' The old record loads first so that the posted values loaded next override the
                 ' copied values.
                 CopyRecord = LoadOldRecord() ' Load old recordset

@@ -154,28 +154,28 @@ Public Class HomeSectionadd
         End Function
 
         ' Property to access the parent Page
-        Public Shadows ReadOnly Property AspNetPage As HomeSectionadd
+        Public ReadOnly Property AspNetPage As HomeSectionadd
             Get
                 Return m_ParentPage
             End Get
         End Property
 
         ' Table HomeSection
-        Public Property HomeSection As AspNetMaker9_Travel_System_Centralized.cHomeSection
+        Public Property HomeSection As cHomeSection
             Get
                 Return ParentPage.HomeSection
             End Get
-            Set(v As AspNetMaker9_Travel_System_Centralized.cHomeSection)
+            Set(v As cHomeSection)
                 ParentPage.HomeSection = v
             End Set
         End Property
 
         ' Table Users
-        Public Property Users As AspNetMaker9_Travel_System_Centralized.cUsers
+        Public Property Users As cUsers
             Get
                 Return ParentPage.Users
             End Get
-            Set(v As AspNetMaker9_Travel_System_Centralized.cUsers)
+            Set(v As cUsers)
                 ParentPage.Users = v
             End Set
         End Property

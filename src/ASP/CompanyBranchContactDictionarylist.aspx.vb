@@ -1146,7 +1146,7 @@ Public Class CompanyBranchContactDictionarylist
                 ' written into the tr: the id r0_CompanyBranchContactDictionary and the added
                 ' ewTemplate class.
                 CompanyBranchContactDictionary.RowAttrs("id") = "r0_CompanyBranchContactDictionary"
-                CompanyBranchContactDictionary.RowAttrs("class") = ew_AppendClass(Convert.ToString(CompanyBranchContactDictionary.RowAttrs("class")), "ewTemplate")
+                CompanyBranchContactDictionary.RowAttrs("class") = ew_AppendClass(CompanyBranchContactDictionary.RowAttrs("class"), "ewTemplate")
                 __w.Write(vbCrLf & vbTab & "<tr")
                 __w.Write(CompanyBranchContactDictionary.RowAttributes)
                 __w.Write(">" & vbCrLf)

@@ -36,7 +36,7 @@ Namespace ASP
 
         Private Sub __RenderContent(ByVal __w As System.Web.UI.HtmlTextWriter, ByVal parameterContainer As System.Web.UI.Control)
             __w.Write(vbCrLf)
-            If ew_Empty(DirectCast(Company, cTable).Export) Then
+            If ew_Empty(Company.Export) Then
                 Me.WriteUTF8ResourceString(__w, 0, 984, True)
                 __w.Write(vbCrLf & "Company_list.ValidateRequired = true; // uses JavaScript validation" & vbCrLf)
                 Me.WriteUTF8ResourceString(__w, 984, 418, True)
@@ -44,21 +44,21 @@ Namespace ASP
             Company_list.Recordset = Company_list.LoadRecordset()
             Company_list.StartRec = 1
             If Company_list.DisplayRecs <= 0 Then Company_list.DisplayRecs = Company_list.TotalRecs
-            If Not Company.ExportAll OrElse Not ew_NotEmpty(DirectCast(Company, cTable).Export) Then Company_list.SetUpStartRec()
+            If Not Company.ExportAll OrElse Not ew_NotEmpty(Company.Export) Then Company_list.SetUpStartRec()
             __w.Write(vbCrLf & "<p class=""aspnetmaker ewTitle"" style=""white-space: nowrap;"">")
             __w.Write(Language.Phrase("TblTypeTABLE"))
-            __w.Write(DirectCast(Company, cTable).TableCaption)
+            __w.Write(Company.TableCaption)
             __w.Write(vbCrLf & "&nbsp;&nbsp;")
             Company_list.ExportOptions.Render("body")
             __w.Write(vbCrLf & "</p>" & vbCrLf)
             If Security.CanSearch Then
-                If DirectCast(Company, cTable).Export = "" AndAlso Company.CurrentAction = "" Then
+                If Company.Export = "" AndAlso Company.CurrentAction = "" Then
                     __w.Write(vbCrLf & "<a href=""javascript:ew_ToggleSearchPanel(Company_list);"" style=""text-decoration: none;""><img id=""Company_list_SearchImage"" src=""aspximages/collapse.gif"" alt="""" width=""9"" height=""9"" border=""0""></a><span class=""aspnetmaker"">&nbsp;")
                     __w.Write(Language.Phrase("Search"))
                     Me.WriteUTF8ResourceString(__w, 1402, 258, True)
                     If gsSearchError = "" Then Company_list.LoadAdvancedSearch()
-                    DirectCast(Company, cTable).RowType = EW_ROWTYPE_SEARCH
-                    DirectCast(Company, cTable).ResetAttrs()
+                    Company.RowType = EW_ROWTYPE_SEARCH
+                    Company.ResetAttrs()
                     Company_list.RenderRow()
                     __w.Write(vbCrLf & "<div id=""xsr_1"" class=""ewCssTableRow"">" & vbCrLf & vbTab & "<span id=""xsc_CountryID"" class=""ewCssTableCell"">" & vbCrLf & vbTab & vbTab & "<span class=""ewSearchCaption"">")
                     __w.Write(Company.CountryID.FldCaption)
@@ -152,7 +152,7 @@ Namespace ASP
             Company_list.ShowPageHeader()
             Company_list.ShowMessage()
             __w.Write(vbCrLf & "<br />" & vbCrLf & "<table cellspacing=""0"" class=""ewGrid""><tr><td class=""ewGridContent"">" & vbCrLf)
-            If ew_Empty(DirectCast(Company, cTable).Export) Then
+            If ew_Empty(Company.Export) Then
                 __w.Write(vbCrLf & "<div class=""ewGridUpperPanel"">" & vbCrLf)
                 If Company.CurrentAction <> "gridadd" AndAlso Company.CurrentAction <> "gridedit" Then
                     __w.Write(vbCrLf & "<form name=""ewpagerform"" id=""ewpagerform"" class=""ewForm"">" & vbCrLf & "<table border=""0"" cellspacing=""0"" cellpadding=""0"" class=""ewPager"">" & vbCrLf & vbTab & "<tr>" & vbCrLf & vbTab & vbTab & "<td>" & vbCrLf)
@@ -293,9 +293,9 @@ Namespace ASP
                         __w.Write(""">")
                         __w.Write(Language.Phrase("AddLink"))
                         __w.Write("&nbsp;")
-                        __w.Write(DirectCast(Company, cTable).TableCaption)
+                        __w.Write(Company.TableCaption)
                         __w.Write("/")
-                        __w.Write(DirectCast(CompanyDictionary, cTable).TableCaption)
+                        __w.Write(CompanyDictionary.TableCaption)
                         __w.Write("</a>&nbsp;&nbsp;" & vbCrLf)
                     End If
                 End If
@@ -304,7 +304,7 @@ Namespace ASP
             __w.Write(vbCrLf & "<form name=""fCompanylist"" id=""fCompanylist"" class=""ewForm"" method=""post"">" & vbCrLf & "<input type=""hidden"" name=""t"" id=""t"" value=""Company"" />" & vbCrLf & "<div id=""gmp_Company"" class=""ewGridMiddlePanel"">" & vbCrLf)
             If Company_list.TotalRecs > 0 Then
                 __w.Write(vbCrLf & "<table cellspacing=""0"" data-rowhighlightclass=""ewTableHighlightRow"" data-rowselectclass=""ewTableSelectRow"" data-roweditclass=""ewTableEditRow"" class=""ewTable ewTableSeparate"">" & vbCrLf)
-                __w.Write(DirectCast(Company, cTable).TableCustomInnerHtml)
+                __w.Write(Company.TableCustomInnerHtml)
                 __w.Write(vbCrLf & "<thead><!-- Table header -->" & vbCrLf & vbTab & "<tr class=""ewTableHeader"">" & vbCrLf)
                 Company_list.RenderListOptions()
                 Company_list.ListOptions.Render("header", "left")
@@ -424,7 +424,7 @@ Namespace ASP
                 End If
                 Company_list.ListOptions.Render("header", "right")
                 __w.Write(vbCrLf & vbTab & "</tr>" & vbCrLf & "</thead>" & vbCrLf & "<tbody><!-- Table body -->" & vbCrLf)
-                If Company.ExportAll AndAlso ew_NotEmpty(DirectCast(Company, cTable).Export) Then
+                If Company.ExportAll AndAlso ew_NotEmpty(Company.Export) Then
                     Company_list.StopRec = Company_list.TotalRecs
                 Else
                     If Company_list.TotalRecs > Company_list.StartRec + Company_list.DisplayRecs - 1 Then
@@ -442,8 +442,8 @@ Namespace ASP
                 ElseIf Not Company.AllowAddDeleteRow AndAlso Company_list.StopRec = 0 Then
                     Company_list.StopRec = Company.GridAddRowCount
                 End If
-                DirectCast(Company, cTable).RowType = EW_ROWTYPE_AGGREGATEINIT
-                DirectCast(Company, cTable).ResetAttrs()
+                Company.RowType = EW_ROWTYPE_AGGREGATEINIT
+                Company.ResetAttrs()
                 Company_list.RenderRow()
                 Company_list.RowCnt = 0
                 Dim isEof As Boolean = False
@@ -453,18 +453,18 @@ Namespace ASP
                     If Company_list.RecCnt >= Company_list.StartRec Then
                         Company_list.RowCnt += 1
                         Company_list.KeyCount = ew_ConvertToInt(Company_list.RowIndex)
-                        DirectCast(Company, cTable).ResetAttrs()
-                        DirectCast(Company, cTable).CssClass = ""
+                        Company.ResetAttrs()
+                        Company.CssClass = ""
                         If Company.CurrentAction = "gridadd" Then
                         Else
                             Company_list.LoadRowValues(Company_list.Recordset)
                         End If
-                        DirectCast(Company, cTable).RowType = EW_ROWTYPE_VIEW
-                        ew_SetAttr(DirectCast(Company, cTable).RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
+                        Company.RowType = EW_ROWTYPE_VIEW
+                        ew_SetAttr(Company.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
                         Company_list.RenderRow()
                         Company_list.RenderListOptions()
                         __w.Write(vbCrLf & vbTab & "<tr")
-                        __w.Write(DirectCast(Company, cTable).RowAttributes)
+                        __w.Write(Company.RowAttributes)
                         __w.Write(">" & vbCrLf)
                         Company_list.ListOptions.Render("body", "left")
                         If Company.Name_Unused.Visible Then
@@ -555,7 +555,7 @@ Namespace ASP
                 Company_list.Recordset.Dispose()
             End If
             If Company_list.TotalRecs > 0 Then
-                If ew_Empty(DirectCast(Company, cTable).Export) Then
+                If ew_Empty(Company.Export) Then
                     __w.Write(vbCrLf & "<div class=""ewGridLowerPanel"">" & vbCrLf)
                     If Company.CurrentAction <> "gridadd" AndAlso Company.CurrentAction <> "gridedit" Then
                         __w.Write(vbCrLf & "<form name=""ewpagerform"" id=""ewpagerform"" class=""ewForm"">" & vbCrLf & "<table border=""0"" cellspacing=""0"" cellpadding=""0"" class=""ewPager"">" & vbCrLf & vbTab & "<tr>" & vbCrLf & vbTab & vbTab & "<td>" & vbCrLf)
@@ -696,9 +696,9 @@ Namespace ASP
                             __w.Write(""">")
                             __w.Write(Language.Phrase("AddLink"))
                             __w.Write("&nbsp;")
-                            __w.Write(DirectCast(Company, cTable).TableCaption)
+                            __w.Write(Company.TableCaption)
                             __w.Write("/")
-                            __w.Write(DirectCast(CompanyDictionary, cTable).TableCaption)
+                            __w.Write(CompanyDictionary.TableCaption)
                             __w.Write("</a>&nbsp;&nbsp;" & vbCrLf)
                         End If
                     End If
@@ -706,9 +706,9 @@ Namespace ASP
                 End If
             End If
             __w.Write(vbCrLf & "</td></tr></table>" & vbCrLf)
-            If DirectCast(Company, cTable).Export = "" AndAlso Company.CurrentAction = "" Then __w.Write(vbCrLf & "<script language=""JavaScript"" type=""text/javascript"">" & vbCrLf & "<!--" & vbCrLf & "ew_UpdateOpts([['x_CityID','x_CountryID',false],['x_CountryID','x_CountryID',false]]);" & vbCrLf & "//-->" & vbCrLf & "</script>" & vbCrLf)
+            If Company.Export = "" AndAlso Company.CurrentAction = "" Then __w.Write(vbCrLf & "<script language=""JavaScript"" type=""text/javascript"">" & vbCrLf & "<!--" & vbCrLf & "ew_UpdateOpts([['x_CityID','x_CountryID',false],['x_CountryID','x_CountryID',false]]);" & vbCrLf & "//-->" & vbCrLf & "</script>" & vbCrLf)
             Company_list.ShowPageFooter()
-            If ew_Empty(DirectCast(Company, cTable).Export) Then Me.WriteUTF8ResourceString(__w, 1660, 459, True)
+            If ew_Empty(Company.Export) Then Me.WriteUTF8ResourceString(__w, 1660, 459, True)
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>

@@ -57,23 +57,23 @@ Public Class HomeSectionadd
         ' The first part of the browser-side check. Captions are passed through ew_JsEncode2
         ' because they land inside a quoted JavaScript string, where a raw quote would break the
         ' script.
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_JsEncode2(HomeSection.Title_AR.FldCaption))
+        __w.Write(ew_JsEncode2(HomeSection.Title_AR.FldCaption))
         Me.WriteUTF8ResourceString(__w, 2938, 327, True)
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_JsEncode2(HomeSection.LinkAR.FldCaption))
+        __w.Write(ew_JsEncode2(HomeSection.LinkAR.FldCaption))
         ' Each check starts with "elm &&", so a field whose row is not rendered is skipped rather
         ' than failing the form.
         __w.Write(""");" & vbCrLf & vbTab & vbTab & "elm = fobj.elements[""x"" + infix + ""_Sort_AR""];" & vbCrLf & vbTab & vbTab & "if (elm && !ew_HasValue(elm))" & vbCrLf & vbTab & vbTab & vbTab & "return ew_OnError(this, elm, ewLanguage.Phrase(""EnterRequiredField"") + "" - ")
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_JsEncode2(HomeSection.Sort_AR.FldCaption))
+        __w.Write(ew_JsEncode2(HomeSection.Sort_AR.FldCaption))
         ' The sort fields are checked twice: first for a value, then for an integer. The integer
         ' check is skipped when the input is hidden.
         __w.Write(""");" & vbCrLf & vbTab & vbTab & "elm = fobj.elements[""x"" + infix + ""_Sort_AR""];" & vbCrLf & vbTab & vbTab & "if (elm && elm.type != ""hidden"" && !ew_CheckInteger(elm.value)) // skip hidden field" & vbCrLf & vbTab & vbTab & vbTab & "return ew_OnError(this, elm, """)
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_JsEncode2(HomeSection.Sort_AR.FldErrMsg))
+        __w.Write(ew_JsEncode2(HomeSection.Sort_AR.FldErrMsg))
         ' The English sort order follows the same two checks as the Arabic one, with its own
         ' caption and error message.
         __w.Write(""");" & vbCrLf & vbTab & vbTab & "elm = fobj.elements[""x"" + infix + ""_Sort_EN""];" & vbCrLf & vbTab & vbTab & "if (elm && !ew_HasValue(elm))" & vbCrLf & vbTab & vbTab & vbTab & "return ew_OnError(this, elm, ewLanguage.Phrase(""EnterRequiredField"") + "" - ")
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_JsEncode2(HomeSection.Sort_EN.FldCaption))
+        __w.Write(ew_JsEncode2(HomeSection.Sort_EN.FldCaption))
         __w.Write(""");" & vbCrLf & vbTab & vbTab & "elm = fobj.elements[""x"" + infix + ""_Sort_EN""];" & vbCrLf & vbTab & vbTab & "if (elm && elm.type != ""hidden"" && !ew_CheckInteger(elm.value)) // skip hidden field" & vbCrLf & vbTab & vbTab & vbTab & "return ew_OnError(this, elm, """)
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_JsEncode2(HomeSection.Sort_EN.FldErrMsg))
+        __w.Write(ew_JsEncode2(HomeSection.Sort_EN.FldErrMsg))
         Me.WriteUTF8ResourceString(__w, 3265, 1111, True)
         ' This turns on the validation script written above. With it false, the required and
         ' integer checks are not run before submit.
@@ -83,7 +83,7 @@ Public Class HomeSectionadd
         __w.Write(Language.Phrase("Add"))
         __w.Write("&nbsp;")
         __w.Write(Language.Phrase("TblTypeTABLE"))
-        __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).TableCaption)
+        __w.Write(HomeSection.TableCaption)
         __w.Write("</p>" & vbCrLf & "<p class=""aspnetmaker""><a href=""")
         __w.Write(HomeSection.ReturnUrl)
         __w.Write(""">")
@@ -96,7 +96,7 @@ Public Class HomeSectionadd
         ' both its label and its input from the form.
         If HomeSection.Position.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Position""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Position.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -111,7 +111,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Title_AR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Title_AR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Title_AR.FldCaption)
             ' Title_AR, LinkAR, Sort_AR and Sort_EN carry the required mark. These are the same
@@ -130,7 +130,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Title_EN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Title_EN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Title_EN.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -145,7 +145,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Photo.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Photo""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Photo.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -155,7 +155,7 @@ Public Class HomeSectionadd
             __w.Write("><span id=""el_Photo"">" & vbCrLf & "<div id=""old_x_Photo"">" & vbCrLf)
             ' With link attributes the stored photo is wrapped in a link, and without them it is
             ' written bare. Both branches write nothing when the stored value is DBNull.
-            If Global.AspNetMaker9_Travel_System_Centralized.ew_NotEmpty(HomeSection.Photo.LinkAttributes) Then
+            If ew_NotEmpty(HomeSection.Photo.LinkAttributes) Then
                 If Not IsDBNull(HomeSection.Photo.Upload.DbValue) Then
                     __w.Write(vbCrLf & "<a")
                     __w.Write(HomeSection.Photo.LinkAttributes)
@@ -194,7 +194,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Caption_AR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Caption_AR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Caption_AR.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -209,7 +209,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Caption_EN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Caption_EN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Caption_EN.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -224,7 +224,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Description_AR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Description_AR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Description_AR.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -250,7 +250,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Description_EN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Description_EN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Description_EN.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -272,7 +272,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.LinkAR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_LinkAR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.LinkAR.FldCaption)
             __w.Write(Language.Phrase("FieldRequiredIndicator"))
@@ -288,7 +288,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.LinkEN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_LinkEN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.LinkEN.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -303,7 +303,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.BootStrapIcon.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_BootStrapIcon""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.BootStrapIcon.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -319,7 +319,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Sort_AR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Sort_AR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Sort_AR.FldCaption)
             __w.Write(Language.Phrase("FieldRequiredIndicator"))
@@ -335,7 +335,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Sort_EN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Sort_EN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Sort_EN.FldCaption)
             __w.Write(Language.Phrase("FieldRequiredIndicator"))
@@ -351,7 +351,7 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Show_AR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Show_AR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Show_AR.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
@@ -359,7 +359,7 @@ Public Class HomeSectionadd
             __w.Write("><span id=""el_Show_AR"">" & vbCrLf)
             ' The checkbox is ticked only when the current value equals "1". The box always posts
             ' value 1, and an unticked checkbox posts nothing.
-            If Global.AspNetMaker9_Travel_System_Centralized.ew_SameStr(HomeSection.Show_AR.CurrentValue, "1") Then
+            If ew_SameStr(HomeSection.Show_AR.CurrentValue, "1") Then
                 ' selwrk is set in both branches, so one checkbox's checked state never carries
                 ' over into the next flag's markup.
                 selwrk = " checked=""checked"""
@@ -375,14 +375,14 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Show_EN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Show_EN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Show_EN.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
             __w.Write(HomeSection.Show_EN.CellAttributes)
             __w.Write("><span id=""el_Show_EN"">" & vbCrLf)
             ' The same "1" rule applies to Show_EN.
-            If Global.AspNetMaker9_Travel_System_Centralized.ew_SameStr(HomeSection.Show_EN.CurrentValue, "1") Then
+            If ew_SameStr(HomeSection.Show_EN.CurrentValue, "1") Then
                 selwrk = " checked=""checked"""
             Else
                 selwrk = ""
@@ -396,14 +396,14 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Special_AR.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Special_AR""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Special_AR.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
             __w.Write(HomeSection.Special_AR.CellAttributes)
             __w.Write("><span id=""el_Special_AR"">" & vbCrLf)
             ' The same "1" rule applies to Special_AR.
-            If Global.AspNetMaker9_Travel_System_Centralized.ew_SameStr(HomeSection.Special_AR.CurrentValue, "1") Then
+            If ew_SameStr(HomeSection.Special_AR.CurrentValue, "1") Then
                 selwrk = " checked=""checked"""
             Else
                 selwrk = ""
@@ -417,14 +417,14 @@ Public Class HomeSectionadd
         End If
         If HomeSection.Special_EN.Visible Then
             __w.Write(vbCrLf & vbTab & "<tr id=""r_Special_EN""")
-            __w.Write(CType(HomeSection, Global.AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(HomeSection.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td class=""ewTableHeader"">")
             __w.Write(HomeSection.Special_EN.FldCaption)
             __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
             __w.Write(HomeSection.Special_EN.CellAttributes)
             __w.Write("><span id=""el_Special_EN"">" & vbCrLf)
             ' The same "1" rule applies to Special_EN.
-            If Global.AspNetMaker9_Travel_System_Centralized.ew_SameStr(HomeSection.Special_EN.CurrentValue, "1") Then
+            If ew_SameStr(HomeSection.Special_EN.CurrentValue, "1") Then
                 selwrk = " checked=""checked"""
             Else
                 selwrk = ""
@@ -439,7 +439,7 @@ Public Class HomeSectionadd
         ' This closes the field table and its wrappers, then writes the single submit button. Its
         ' caption comes from the "AddBtn" phrase.
         __w.Write(vbCrLf & "</table>" & vbCrLf & "</div>" & vbCrLf & "</td></tr></table>" & vbCrLf & "<p />" & vbCrLf & "<input type=""submit"" name=""btnAction"" id=""btnAction"" value=""")
-        __w.Write(Global.AspNetMaker9_Travel_System_Centralized.ew_BtnCaption(Language.Phrase("AddBtn")))
+        __w.Write(ew_BtnCaption(Language.Phrase("AddBtn")))
         __w.Write(""" />" & vbCrLf & "</form>" & vbCrLf)
         HomeSection_add.ShowPageFooter()
         ' This is the last resource chunk, 6686 to 6956, which closes the content markup.

@@ -159,7 +159,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     End Function
 
     Public Shared Function ew_GetPageName(ByVal url As String) As String
-        Dim s As String = Convert.ToString(url)
+        Dim s As String = url
         If s.Contains("?") Then s = s.Substring(0, s.IndexOf("?"))
         Return s.Substring(s.LastIndexOf("/") + 1)
     End Function

@@ -66,7 +66,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
         ' Read the posted file and the keep (1) / remove (2) / replace (3) action
         Public Function UploadFile() As Boolean
-            Action = Convert.ToString(HttpContext.Current.Request.Form(FormName("a")))
+            Action = HttpContext.Current.Request.Form(FormName("a"))
             Value = DBNull.Value
             FileName = ""
             Dim file As HttpPostedFile = HttpContext.Current.Request.Files(FormName("x"))
@@ -443,9 +443,8 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         End Property
 
         Private Function BuildSql(ByVal sSelect As String, ByVal sWhere As String, ByVal sOrderBy As String) As String
-            Dim sFilter As String = sWhere
             Dim sSql As String = sSelect
-            If sFilter <> "" Then sSql &= " WHERE " & sFilter
+            If sWhere <> "" Then sSql &= " WHERE " & sWhere
             If sOrderBy <> "" Then sSql &= " ORDER BY " & sOrderBy
             Return sSql
         End Function
