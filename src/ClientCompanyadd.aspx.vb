@@ -667,10 +667,7 @@ Partial Public Class ClientCompanyadd
 
             ' Initialize form error message
             gsFormError = ""
-            ' Only the Else branch acts: an empty ClientID adds a required-field error to
-            ' gsFormError.
-            If Not ew_Empty(ClientCompany.ClientID.FormValue) Then
-            Else
+            If ew_Empty(ClientCompany.ClientID.FormValue) Then
                 ew_AddMessage(gsFormError, Language.Phrase("EnterRequiredField") & " - " & ClientCompany.ClientID.FldCaption)
             End If
 

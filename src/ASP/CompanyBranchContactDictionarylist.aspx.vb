@@ -123,7 +123,7 @@ Public Class CompanyBranchContactDictionarylist
             If CompanyBranchContactDictionary_list.DisplayRecs <= 0 Then CompanyBranchContactDictionary_list.DisplayRecs = CompanyBranchContactDictionary_list.TotalRecs
             ' SetUpStartRec is skipped only when exporting all records, which leaves StartRec at
             ' 1.
-            If Not CompanyBranchContactDictionary.ExportAll OrElse Not ew_NotEmpty(CompanyBranchContactDictionary.Export) Then CompanyBranchContactDictionary_list.SetUpStartRec()
+            If Not CompanyBranchContactDictionary.ExportAll OrElse ew_Empty(CompanyBranchContactDictionary.Export) Then CompanyBranchContactDictionary_list.SetUpStartRec()
         End If
         __w.Write(vbCrLf & "<p class=""aspnetmaker ewTitle"" style=""white-space: nowrap;"">")
         __w.Write(Language.Phrase("TblTypeTABLE"))

@@ -44,7 +44,7 @@ Namespace ASP
             Company_list.Recordset = Company_list.LoadRecordset()
             Company_list.StartRec = 1
             If Company_list.DisplayRecs <= 0 Then Company_list.DisplayRecs = Company_list.TotalRecs
-            If Not Company.ExportAll OrElse Not ew_NotEmpty(Company.Export) Then Company_list.SetUpStartRec()
+            If Not Company.ExportAll OrElse ew_Empty(Company.Export) Then Company_list.SetUpStartRec()
             __w.Write(vbCrLf & "<p class=""aspnetmaker ewTitle"" style=""white-space: nowrap;"">")
             __w.Write(Language.Phrase("TblTypeTABLE"))
             __w.Write(Company.TableCaption)
@@ -455,8 +455,7 @@ Namespace ASP
                         Company_list.KeyCount = ew_ConvertToInt(Company_list.RowIndex)
                         Company.ResetAttrs()
                         Company.CssClass = ""
-                        If Company.CurrentAction = "gridadd" Then
-                        Else
+                        If Company.CurrentAction <> "gridadd" Then
                             Company_list.LoadRowValues(Company_list.Recordset)
                         End If
                         Company.RowType = EW_ROWTYPE_VIEW

@@ -36,8 +36,6 @@ UserLevelPermissions_list.ValidateRequired = true; // uses JavaScript validation
 //-->
 </script>
 <% End If %>
-<% If Not ew_Empty(UserLevelPermissions.Export) AndAlso UserLevelPermissions.Export = "print" Then %>
-<% End If %>
 <%
 UserLevelPermissions_list.Recordset = UserLevelPermissions_list.LoadRecordset()
 UserLevelPermissions_list.StartRec = 1
@@ -216,8 +214,7 @@ UserLevelPermissions_list.ListOptions.Render("header", "right")
 		UserLevelPermissions_list.KeyCount = ew_ConvertToInt(UserLevelPermissions_list.RowIndex)
 		UserLevelPermissions.ResetAttrs()
 		UserLevelPermissions.CssClass = ""
-		If UserLevelPermissions.CurrentAction = "gridadd" Then ' Grid add
-		Else
+		If UserLevelPermissions.CurrentAction <> "gridadd" Then
 			UserLevelPermissions_list.LoadRowValues(UserLevelPermissions_list.Recordset) ' Load row values
 		End If
 
@@ -347,10 +344,6 @@ UserLevelPermissions_list.ListOptions.Render("body", "right")
 <% End If %>
 <% End If %>
 </td></tr></table>
-<%
-If (UserLevelPermissions.Export = "") AndAlso (UserLevelPermissions.CurrentAction = "") Then
-End If
-%>
 <%
 UserLevelPermissions_list.ShowPageFooter()
 If ew_Empty(UserLevelPermissions.Export) Then
