@@ -85,9 +85,9 @@ Partial Public Class Agentsadd
                 ' The stored text is passed through ew_AddMessage and written back. Several
                 ' assignments within one request are combined rather than the last replacing the
                 ' others. The failure and success setters below work the same way.
-                Dim m = Convert.ToString(ew_Session("Travel_System_Centralized_Message"))
-                ew_AddMessage(m, v)
-                ew_Session("Travel_System_Centralized_Message") = m
+                Dim msg = Convert.ToString(ew_Session("Travel_System_Centralized_Message"))
+                ew_AddMessage(msg, v)
+                ew_Session("Travel_System_Centralized_Message") = msg
             End Set
         End Property
 
@@ -101,9 +101,9 @@ Partial Public Class Agentsadd
                 Return ew_Session("Travel_System_Centralized_Failure_Message")
             End Get
             Set(ByVal v As String)
-                Dim m = Convert.ToString(ew_Session("Travel_System_Centralized_Failure_Message"))
-                ew_AddMessage(m, v)
-                ew_Session("Travel_System_Centralized_Failure_Message") = m
+                Dim msg = Convert.ToString(ew_Session("Travel_System_Centralized_Failure_Message"))
+                ew_AddMessage(msg, v)
+                ew_Session("Travel_System_Centralized_Failure_Message") = msg
             End Set
         End Property
 
@@ -117,9 +117,9 @@ Partial Public Class Agentsadd
                 Return ew_Session("Travel_System_Centralized_Success_Message")
             End Get
             Set(ByVal v As String)
-                Dim m = Convert.ToString(ew_Session("Travel_System_Centralized_Success_Message"))
-                ew_AddMessage(m, v)
-                ew_Session("Travel_System_Centralized_Success_Message") = m
+                Dim msg = Convert.ToString(ew_Session("Travel_System_Centralized_Success_Message"))
+                ew_AddMessage(msg, v)
+                ew_Session("Travel_System_Centralized_Success_Message") = msg
             End Set
         End Property
 
@@ -1070,11 +1070,11 @@ Partial Public Class Agentsadd
             ValidateForm = ew_Empty(gsFormError)
 
             ' Call Form_CustomValidate event
-            Dim _CustomError As String = ""
+            Dim sFormCustomError As String = ""
             ' Because of AndAlso, Form_CustomValidate runs only when the required-field checks
-            ' have passed. Whatever it puts in CustomError is then added to gsFormError.
-            ValidateForm = ValidateForm AndAlso Form_CustomValidate(_CustomError)
-            ew_AddMessage(gsFormError, _CustomError)
+            ' have passed. Whatever it puts in sFormCustomError is then added to gsFormError.
+            ValidateForm = ValidateForm AndAlso Form_CustomValidate(sFormCustomError)
+            ew_AddMessage(gsFormError, sFormCustomError)
             Return ValidateForm
         End Function
 

@@ -95,7 +95,7 @@ Public Class Companylist
         Public ExportOptions As cListOptions ' Export options
         Public MultiSelectKey As String
         Public RestoreSearch As Boolean
-        Public x__Priv As Integer
+        Public Priv As Integer
         Public CompanyDictionary_Count As Integer
         Public Recordset As System.Data.SqlClient.SqlDataReader
         Public OldRecordset As System.Data.SqlClient.SqlDataReader

@@ -47,9 +47,9 @@ Public Class HomeSectionadd
                 Return ew_Session("Travel_System_Centralized_Message")
             End Get
             Set(ByVal v As String)
-                Dim m = Convert.ToString(ew_Session("Travel_System_Centralized_Message"))
-                ew_AddMessage(m, v)
-                ew_Session("Travel_System_Centralized_Message") = m
+                Dim msg = Convert.ToString(ew_Session("Travel_System_Centralized_Message"))
+                ew_AddMessage(msg, v)
+                ew_Session("Travel_System_Centralized_Message") = msg
             End Set
         End Property
 
@@ -59,9 +59,9 @@ Public Class HomeSectionadd
                 Return ew_Session("Travel_System_Centralized_Failure_Message")
             End Get
             Set(ByVal v As String)
-                Dim m = Convert.ToString(ew_Session("Travel_System_Centralized_Failure_Message"))
-                ew_AddMessage(m, v)
-                ew_Session("Travel_System_Centralized_Failure_Message") = m
+                Dim msg = Convert.ToString(ew_Session("Travel_System_Centralized_Failure_Message"))
+                ew_AddMessage(msg, v)
+                ew_Session("Travel_System_Centralized_Failure_Message") = msg
             End Set
         End Property
 
@@ -71,9 +71,9 @@ Public Class HomeSectionadd
                 Return ew_Session("Travel_System_Centralized_Success_Message")
             End Get
             Set(ByVal v As String)
-                Dim m = Convert.ToString(ew_Session("Travel_System_Centralized_Success_Message"))
-                ew_AddMessage(m, v)
-                ew_Session("Travel_System_Centralized_Success_Message") = m
+                Dim msg = Convert.ToString(ew_Session("Travel_System_Centralized_Success_Message"))
+                ew_AddMessage(msg, v)
+                ew_Session("Travel_System_Centralized_Success_Message") = msg
             End Set
         End Property
 
@@ -654,9 +654,9 @@ Public Class HomeSectionadd
             ' Return validate result
             ValidateForm = ew_Empty(gsFormError)
             ' Call Form_CustomValidate event
-            Dim _CustomError As String = ""
-            ValidateForm = ValidateForm AndAlso Form_CustomValidate(_CustomError)
-            ew_AddMessage(gsFormError, _CustomError)
+            Dim sFormCustomError As String = ""
+            ValidateForm = ValidateForm AndAlso Form_CustomValidate(sFormCustomError)
+            ew_AddMessage(gsFormError, sFormCustomError)
             Return ValidateForm
         End Function
 

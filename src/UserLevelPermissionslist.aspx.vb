@@ -95,7 +95,7 @@ Public Class UserLevelPermissionslist
         Public ExportOptions As cListOptions ' Export options
         Public MultiSelectKey As String
         Public RestoreSearch As Boolean
-        Public x__Priv As Integer
+        Public Priv As Integer
         Public Recordset As System.Data.SqlClient.SqlDataReader
         Public OldRecordset As System.Data.SqlClient.SqlDataReader
         Public Pager As Object
@@ -440,7 +440,6 @@ Public Class UserLevelPermissionslist
             ' Build filter
             Dim sFilter As String = ""
             Dim sFilterList As String = ""
-            Dim sSrchAdvanced As String = ""
             DbMasterFilter = ""
             DbDetailFilter = ""
 
@@ -472,19 +471,18 @@ Public Class UserLevelPermissionslist
             End If
             LoadSortOrder()
 
-            sSrchAdvanced = ""
             ' "(0=1)" is never true, so a user without list permission gets an empty list instead
             ' of an error.
             If Not Security.CanList Then
-                sSrchAdvanced = "(0=1)" ' Filter all records
+                sFilter = "(0=1)" ' Filter all records
             End If
             ' The detail filter and the search filter are added on top of the permission filter,
             ' so "(0=1)" still applies to the combined filter.
-            ew_AddFilter(sSrchAdvanced, DbDetailFilter)
-            ew_AddFilter(sSrchAdvanced, SearchWhere)
+            ew_AddFilter(sFilter, DbDetailFilter)
+            ew_AddFilter(sFilter, SearchWhere)
 
             ' Save search criteria
-            UserLevelPermissions.SessionWhere = sSrchAdvanced
+            UserLevelPermissions.SessionWhere = sFilter
 
             ' Build filter
             UserLevelPermissions.CurrentFilter = ""
