@@ -687,9 +687,7 @@ Partial Public Class ClientCompanyadd
         '
         Function AddRow(ByVal RsOld As OrderedDictionary) As Boolean
             Dim Result As Boolean = False
-            Dim dr As SqlClient.SqlDataReader = Nothing
             Dim rs As OrderedDictionary = New OrderedDictionary()
-            Dim sFilter As String = ""
             Try
 
                 ' Field ClientID

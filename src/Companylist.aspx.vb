@@ -369,8 +369,6 @@ Public Class Companylist
             gsExport = Company.Export
             gsExportFile = Company.TableVar ' Get export file, used in header
 
-            ' Content-Type charset
-            Dim sContentType As String = IIf(ew_NotEmpty("utf-8"), ";charset=utf-8", "")
             Dim iGridAddRowCount As Integer = ew_ConvertToInt(ew_Get("gridaddcnt"))
             ' Only a positive gridaddcnt changes the grid add row count. Zero or a negative value
             ' keeps the current count.
@@ -639,7 +637,6 @@ Public Class Companylist
         ' Build search SQL
         '
         Public Sub BuildSearchSql(ByRef Where As String, Fld As cField, MultiValue As Boolean)
-            Dim FldParm As String = Fld.FldVar.Substring(2)
             Dim FldVal As String = CStr(Fld.AdvancedSearch.SearchValue) ' x_FldVar
             Dim FldOpr As String = Fld.AdvancedSearch.SearchOperator ' z_FldVar
             Dim FldCond As String = Fld.AdvancedSearch.SearchCondition ' v_FldVar
@@ -925,8 +922,7 @@ Public Class Companylist
 
                 ' Reset sorting order
                 If ew_SameText(sCmd, "resetsort") Then
-                    Dim sOrderBy As String = ""
-                    Company.SessionOrderBy = sOrderBy
+                    Company.SessionOrderBy = ""
                     Company.Name_Unused.Sort = ""
                     Company.CompanyCode.Sort = ""
                     Company.CountryID.Sort = ""

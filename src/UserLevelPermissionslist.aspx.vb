@@ -372,7 +372,6 @@ Public Class UserLevelPermissionslist
             End If
             gsExport = UserLevelPermissions.Export ' Get export parameter, used in header
             gsExportFile = UserLevelPermissions.TableVar ' Get export file, used in header
-            Dim sCharSet As String = IIf(ew_NotEmpty("utf-8"), ";charset=utf-8", "")
 
             ' Get grid add count
             Dim gridaddcnt As Integer = ew_ConvertToInt(ew_Get("gridaddcnt"))
@@ -439,7 +438,6 @@ Public Class UserLevelPermissionslist
 
             ' Build filter
             Dim sFilter As String = ""
-            Dim sFilterList As String = ""
             DbMasterFilter = ""
             DbDetailFilter = ""
 
@@ -561,8 +559,7 @@ Public Class UserLevelPermissionslist
 
                 ' Reset sort criteria
                 If ew_SameText(sCmd, "resetsort") Then
-                    Dim sOrderBy As String = ""
-                    UserLevelPermissions.SessionOrderBy = sOrderBy
+                    UserLevelPermissions.SessionOrderBy = ""
                     UserLevelPermissions.UserLevelID.Sort = ""
                     UserLevelPermissions.zTableName.Sort = ""
                     UserLevelPermissions.Permission.Sort = ""
