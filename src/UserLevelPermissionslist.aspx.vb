@@ -241,7 +241,7 @@ Public Class UserLevelPermissionslist
 
         Public ReadOnly Property AspNetPage() As UserLevelPermissionslist
             Get
-                Return CType(m_ParentPage, UserLevelPermissionslist) ' Inherit parent page
+                Return CType(m_ParentPage, UserLevelPermissionslist)
             End Get
         End Property
 

@@ -63,7 +63,7 @@ Public Class CompanyBranchContactDictionarylist
         __w.Write(vbCrLf)
         ' The validation script is written only for the screen view, never for an export. Field
         ' captions and the Sort error message sit inside JavaScript string literals, hence
-        ' ew_JsEncode2. Title and Sort are required, and Sort must be an integer unless its input
+        ' ew_JsEncode2. LanguageID, Title and Sort are required, and Sort must be an integer unless its input
         ' is hidden.
         If ew_Empty(CompanyBranchContactDictionary.Export) Then
             Me.WriteUTF8ResourceString(__w, 9702, 1263, True)
@@ -550,8 +550,8 @@ Public Class CompanyBranchContactDictionarylist
             End If
             If CompanyBranchContactDictionary_list.Recordset IsNot Nothing AndAlso CompanyBranchContactDictionary_list.Recordset.HasRows Then
                 ' Moves the reader past the records of earlier pages. If the recordset holds fewer
-                ' than StartRec - 1 rows, RecCnt stops short and the rows drawn below start
-                ' earlier than StartRec.
+                ' than StartRec - 1 rows, RecCnt stops short, and the loop below counts on to
+                ' StartRec without reading before it draws a row.
                 For skipIndex As Integer = 1 To CompanyBranchContactDictionary_list.StartRec - 1
                     If CompanyBranchContactDictionary_list.Recordset.Read() Then
                         CompanyBranchContactDictionary_list.RecCnt += 1
